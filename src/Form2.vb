@@ -289,7 +289,7 @@ Public Class 交互识别
             tg = Graphics.FromImage(TCX)
             tg.DrawLine(Tpen, Sx(p), Sy(p), Ex(p), Ey(p))
         Next
-        TCX.Save(Pathname & "\Transects.png", Imaging.ImageFormat.Png)
+        TCX.Save(Pathname & "Transects.png", Imaging.ImageFormat.Png)
         MsgBox("Transects.png has been created and saved.")
     End Sub
 
@@ -933,9 +933,9 @@ Public Class 交互识别
                     total = total + Positions(f, p)
                 End If
             Next
-            ' With a single marked image, mean and s2 stay 0, so that position is cleared unless
-            ' it is exactly 0. When all positions are equal, none is cleared.
-            If fsum1 > 1 Then
+            ' A single marked image is its own mean with s2 0, so it stays. When all positions are
+            ' equal, none is cleared.
+            If fsum1 > 0 Then
                 mean = total / fsum1
                 For f = 1 To fsum
                     If PosOK(f, p) = True Then
