@@ -9,9 +9,7 @@ Public Class StartTests
         Assert.True(form.Button6.Visible)
         Assert.False(form.Panel1.Visible)
         ' Closed with no survey open, it only shows its message.
-        Dim done = Survey.Answer("")
-        form.Close()
-        Assert.Equal(1, done())
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>

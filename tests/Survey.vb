@@ -66,10 +66,10 @@ Module Survey
                End Function
     End Function
 
-    ''' <summary>Clicks a button that shows one message box, and answers it.</summary>
-    Sub Confirm(button As Button)
+    ''' <summary>Runs an action that shows one message box, such as a click or closing, and answers it.</summary>
+    Sub Confirm(action As Action)
         Dim done = Answer("")
-        button.PerformClick()
+        action()
         Assert.Equal(1, done())
     End Sub
 

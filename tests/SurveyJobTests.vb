@@ -8,12 +8,6 @@ Public Class SurveyJobTests
     Shared ReadOnly White As Integer = Color.White.ToArgb()
     Shared ReadOnly Black As Integer = Color.Black.ToArgb()
 
-    Shared Sub Close(form As Form)
-        Dim done = Survey.Answer("")
-        form.Close()
-        Assert.Equal(1, done())
-    End Sub
-
     <Fact>
     Sub OpenFillsTheListsDrawsTransectOneAndSavesThePreviousSurvey()
         Dim first = Survey.Make(2, {"10,,,"}, "Ratio,7")
@@ -32,7 +26,7 @@ Public Class SurveyJobTests
         Survey.Open(Survey.Make(1, {}, "Ratio,40"), form)
         Assert.Equal("", Survey.Saved(first)(1)(2))
         Assert.Equal("10", form.Ra.Text)
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -44,7 +38,7 @@ Public Class SurveyJobTests
         form.OpenCSV.PerformClick()
         Assert.Equal(1, done())
         form.Button6.PerformClick()
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
         Assert.False(File.Exists(Path.Combine(folder, "survey.csv")))
     End Sub
 
@@ -56,7 +50,7 @@ Public Class SurveyJobTests
         Assert.Equal("20", form.TDist.Text)
         form.Button6.PerformClick()
         Assert.Equal("20", Survey.Saved(folder)(1)(2))
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -69,7 +63,7 @@ Public Class SurveyJobTests
         ' 10 pixels before the start.
         Survey.ClickAt(form, 80, 50, 32, 14)
         Assert.Equal(-5.0, Val(form.TDist.Text), 2)
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -89,7 +83,7 @@ Public Class SurveyJobTests
         Next
         form.Filecombo.SelectedIndex = 1
         Assert.EndsWith("im2.png", form.Text)
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -108,7 +102,7 @@ Public Class SurveyJobTests
         form.TransectCombo.SelectedIndex = 1
         Assert.Equal(Color.FromArgb(255, 255, 100).ToArgb(), Survey.PixelAt(form, 100, 70, 90.5, 65.5).ToArgb())
         Assert.Equal(Color.FromArgb(50, 50, 200).ToArgb(), Survey.PixelAt(form, 100, 70, 110.5, 65.5).ToArgb())
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -125,7 +119,7 @@ Public Class SurveyJobTests
         Dim rows = Survey.Saved(folder)
         Assert.Equal({"", "10", "", ""}, rows(1).Skip(2))
         Assert.Equal({"", "", "", ""}, rows(2).Skip(2))
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -143,7 +137,7 @@ Public Class SurveyJobTests
         Next
         Assert.Equal("30", form.Ra.Text)
         Assert.Equal(Black, CType(form.P2.Image, Bitmap).GetPixel(centre.X + 150, centre.Y - 60).ToArgb())
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -158,7 +152,7 @@ Public Class SurveyJobTests
             Assert.Equal(mode, form.Chazhi.Text)
             Assert.Equal(White, Survey.PixelAt(form, 100, 30, 90.5, 25.5).ToArgb())
         Next
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -175,27 +169,27 @@ Public Class SurveyJobTests
         Assert.DoesNotContain(Color.Cyan.ToArgb(), colours(70))
         ' Hue 170 of the blue less hue 42.5 of the yellow, on the 0..255 scale.
         Assert.Equal("127.5", form.GRAD.Text)
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
     Sub DrawTraWritesTransectsPngIntoTheSurveyFolder()
         Dim folder = Survey.Make(1, {})
         Dim form = Survey.Open(folder)
-        Survey.Confirm(form.B剖面线)
+        Survey.Confirm(AddressOf form.B剖面线.PerformClick)
         Assert.Equal({"Transects.png"}, Directory.GetFiles(folder, "*Transects.png").Select(Function(f) Path.GetFileName(f)))
         Using drawn As New Bitmap(Path.Combine(folder, "Transects.png"))
             Assert.Equal(Color.Red.ToArgb(), drawn.GetPixel(60, 30).ToArgb())
             Assert.Equal(White, drawn.GetPixel(60, 10).ToArgb())
         End Using
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
     Sub AutoRecFillsUnmarkedTransectsFromTheDetector()
         Dim folder = Survey.Make(2, {",,10,"})
         Dim form = Survey.Open(folder)
-        Survey.Confirm(form.AutoRec)
+        Survey.Confirm(AddressOf form.AutoRec.PerformClick)
         Dim rows = Survey.Saved(folder)
         For f = 1 To 2
             ' Both edges lie at x 100, 80 pixels from the start: 40 at resolution 0.5.
@@ -206,20 +200,20 @@ Public Class SurveyJobTests
         Next
         Assert.Equal("10", rows(1)(4))
         Assert.Equal("", rows(2)(4))
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
     Sub AutoCheckClearsPositionsBeyondThreeSigma()
         Dim folder = Survey.Make(12, Enumerable.Range(1, 12).Select(Function(f) If(f = 12, "100", "10") & "," & If(f = 1, "30", "") & ",5,").ToArray())
         Dim form = Survey.Open(folder)
-        Survey.Confirm(form.Button1)
+        Survey.Confirm(AddressOf form.Button1.PerformClick)
         form.Button6.PerformClick()
         Dim rows = Survey.Saved(folder)
         Assert.Equal({"10", "30", "5"}, rows(1).Skip(2).Take(3))
         Assert.Equal({"10", "", "5"}, rows(11).Skip(2).Take(3))
         Assert.Equal({"", "", "5"}, rows(12).Skip(2).Take(3))
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -231,7 +225,7 @@ Public Class SurveyJobTests
         File.Delete(csv)
         form.Button6.PerformClick()
         Assert.Equal(written, File.ReadAllText(csv))
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
     End Sub
 
     <Fact>
@@ -239,7 +233,7 @@ Public Class SurveyJobTests
         Dim folder = Survey.Make(1, {"10,,,"})
         Dim form = Survey.Open(folder)
         form.Button3.PerformClick()
-        Close(form)
+        Survey.Confirm(AddressOf form.Close)
         Assert.Equal("", Survey.Saved(folder)(1)(2))
     End Sub
 End Class
