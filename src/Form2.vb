@@ -59,83 +59,83 @@ Public Class 交互识别
                 dataname = Mid(CSVfilename, 1, n) & "csv"
 
                 Dim sarray(100) As String
-                Dim SR As New IO.StreamReader(CSVfilename, System.Text.Encoding.GetEncoding("gb2312"))
                 Dim Line As String
-                ' Three header rows are each read from their second field: resolution, transect
-                ' count psum and image count fsum.
-                Line = SR.ReadLine
-                sarray = Split(Line, ",")
-                resolution = Val(sarray(1))
-
-                Line = SR.ReadLine
-                sarray = Split(Line, ",")
-                psum = Val(sarray(1))
-
-                Line = SR.ReadLine
-                sarray = Split(Line, ",")
-                fsum = Val(sarray(1))
-
-                ' The extra slot keeps indices psum and fsum in range when counting from 1.
-                ReDim Sx(psum + 1)
-                ReDim Sy(psum + 1)
-                ReDim Ex(psum + 1)
-                ReDim Ey(psum + 1)
-                ReDim Traname(psum + 1)
-                ReDim imagenames(fsum + 1)
-                ReDim Positions(fsum + 1, psum + 1)
-                ReDim PosOK(fsum + 1, psum + 1)
-
-                'Read Transects name
-                SR.ReadLine()
-                Dim p As Integer
-                TransectCombo.Items.Clear()
-                ' One row per transect: name, start x, start y, end x and end y in image pixels.
-                For p = 1 To psum
+                Using SR As New IO.StreamReader(CSVfilename, System.Text.Encoding.GetEncoding("gb2312"))
+                    ' Three header rows are each read from their second field: resolution, transect
+                    ' count psum and image count fsum.
                     Line = SR.ReadLine
                     sarray = Split(Line, ",")
-                    Traname(p) = sarray(0)
-                    TransectCombo.Items.Add(Traname(p))
-                    Sx(p) = Val(sarray(1))
-                    Sy(p) = Val(sarray(2))
-                    Ex(p) = Val(sarray(3))
-                    Ey(p) = Val(sarray(4))
-                Next p
-                SR.Close()
+                    resolution = Val(sarray(1))
+
+                    Line = SR.ReadLine
+                    sarray = Split(Line, ",")
+                    psum = Val(sarray(1))
+
+                    Line = SR.ReadLine
+                    sarray = Split(Line, ",")
+                    fsum = Val(sarray(1))
+
+                    ' The extra slot keeps indices psum and fsum in range when counting from 1.
+                    ReDim Sx(psum + 1)
+                    ReDim Sy(psum + 1)
+                    ReDim Ex(psum + 1)
+                    ReDim Ey(psum + 1)
+                    ReDim Traname(psum + 1)
+                    ReDim imagenames(fsum + 1)
+                    ReDim Positions(fsum + 1, psum + 1)
+                    ReDim PosOK(fsum + 1, psum + 1)
+
+                    'Read Transects name
+                    SR.ReadLine()
+                    Dim p As Integer
+                    TransectCombo.Items.Clear()
+                    ' One row per transect: name, start x, start y, end x and end y in image pixels.
+                    For p = 1 To psum
+                        Line = SR.ReadLine
+                        sarray = Split(Line, ",")
+                        Traname(p) = sarray(0)
+                        TransectCombo.Items.Add(Traname(p))
+                        Sx(p) = Val(sarray(1))
+                        Sy(p) = Val(sarray(2))
+                        Ex(p) = Val(sarray(3))
+                        Ey(p) = Val(sarray(4))
+                    Next p
+                End Using
 
                 'Read Position & imagenames
                 Dim f As Integer
                 ' The companion csv must hold a header row, then fsum rows of number, image name
                 ' and one cell per transect. An empty cell means no position. A short row throws
                 ' and lands in the Catch below.
-                Dim SR2 As New IO.StreamReader(dataname, System.Text.Encoding.GetEncoding("gb2312"))
-                Line = SR2.ReadLine()
-                sarray = Split(Line, ",")
-
-                For fno = 1 To fsum
+                Using SR2 As New IO.StreamReader(dataname, System.Text.Encoding.GetEncoding("gb2312"))
                     Line = SR2.ReadLine()
                     sarray = Split(Line, ",")
-                    imagenames(fno) = Trim(sarray(1))
-                    For pno = 1 To psum
-                        If sarray(1 + pno) = "" Then
-                            PosOK(fno, pno) = False
-                            Positions(fno, pno) = 0
-                        Else
-                            PosOK(fno, pno) = True
-                            Positions(fno, pno) = Val(sarray(1 + pno))
-                        End If
+
+                    For fno = 1 To fsum
+                        Line = SR2.ReadLine()
+                        sarray = Split(Line, ",")
+                        imagenames(fno) = Trim(sarray(1))
+                        For pno = 1 To psum
+                            If sarray(1 + pno) = "" Then
+                                PosOK(fno, pno) = False
+                                Positions(fno, pno) = 0
+                            Else
+                                PosOK(fno, pno) = True
+                                Positions(fno, pno) = Val(sarray(1 + pno))
+                            End If
+                        Next
                     Next
-                Next
-                ' A trailing "Ratio,n" row sets the zoom. A ratio outside 1..30, including the 0
-                ' of a fresh form, falls back to 10.
-                Line = SR2.ReadLine
-                sarray = Split(Line, ",")
-                If UBound(sarray) >= 1 Then
-                    ratio = Val(sarray(1))
-                End If
-                If ratio < 1 Or ratio > 30 Then
-                    ratio = 10
-                End If
-                SR2.Close()
+                    ' A trailing "Ratio,n" row sets the zoom. A ratio outside 1..30, including the 0
+                    ' of a fresh form, falls back to 10.
+                    Line = SR2.ReadLine
+                    sarray = Split(Line, ",")
+                    If UBound(sarray) >= 1 Then
+                        ratio = Val(sarray(1))
+                    End If
+                    If ratio < 1 Or ratio > 30 Then
+                        ratio = 10
+                    End If
+                End Using
 
                 fno = 1
                 pno = 1
@@ -174,13 +174,18 @@ Public Class 交互识别
             End If
         Catch exc As Exception
             ' Cleared so that Save, closing and the next open do not write over the csv of a
-            ' survey that failed to load.
+            ' survey that failed to load, and its half-loaded panel is hidden as at the start.
             Pathname = ""
+            Panel1.Visible = False
             MsgBox(exc.Message)
+        Finally
+            ' A cancelled or failed open draws again, as a finished one does.
+            initing = False
         End Try
     End Sub
 
     Private Sub P2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles P2.MouseDown
+        If Pathname = "" Then Exit Sub
         Dim newx, newy, p1dist, p2dist, p12dist As Single
         Dim Rx, Ry As Integer
         Rx = Bw / ratio / 2
@@ -288,8 +293,11 @@ Public Class 交互识别
             Dim tg As Graphics
             tg = Graphics.FromImage(TCX)
             tg.DrawLine(Tpen, Sx(p), Sy(p), Ex(p), Ey(p))
+            tg.Dispose()
         Next
         TCX.Save(Pathname & "Transects.png", Imaging.ImageFormat.Png)
+        TCX.Dispose()
+        Tpen.Dispose()
         MsgBox("Transects.png has been created and saved.")
     End Sub
 
@@ -349,9 +357,11 @@ Public Class 交互识别
     End Sub
 
     ''' <summary>
-    ''' KeyPreview is set on the form, so these letters work whichever control has focus.
+    ''' KeyPreview is set on the form, so these letters work whichever control has focus, once a
+    ''' survey is open.
     ''' </summary>
     Private Sub 交互识别_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+        If Pathname = "" Then Exit Sub
         If e.KeyCode = Keys.Q Then
             deletepoint()
         End If

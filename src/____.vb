@@ -11,7 +11,10 @@ Module 读写图像
     Public stride As Integer
     Sub 读入图像(ByRef Filename As String)
         Application.DoEvents() '暂时放弃控制权,否则会假死，trick
+        Dim Previous As Bitmap = YBitmap
         YBitmap = New System.Drawing.Bitmap(Filename)
+        ' The image replaced is released, so that its file is not held open.
+        If Previous IsNot Nothing Then Previous.Dispose()
         W = YBitmap.Width
         H = YBitmap.Height
     End Sub

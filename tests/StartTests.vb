@@ -8,6 +8,11 @@ Public Class StartTests
         Assert.True(form.OpenCSV.Visible)
         Assert.True(form.Button6.Visible)
         Assert.False(form.Panel1.Visible)
+        ' Before a survey is open, a press on the view and the keys do nothing.
+        Survey.Send(form.P2, &H201, 1)
+        For Each key In {Keys.Q, Keys.Z, Keys.X, Keys.A, Keys.S}
+            Survey.Press(form, key)
+        Next
         ' Closed with no survey open, it only shows its message.
         Survey.Confirm(AddressOf form.Close)
     End Sub

@@ -39,7 +39,8 @@ Module Survey
 
     ''' <summary>
     ''' Until the returned function is called, answers each dialog that opens: a file dialog with
-    ''' casFile, a message box with OK. That function returns the count of message boxes answered.
+    ''' casFile (Cancel where it is Nothing), a message box with OK. That function returns the count
+    ''' of message boxes answered.
     ''' </summary>
     Function Answer(casFile As String) As Func(Of Integer)
         Dim messages = 0
@@ -52,7 +53,7 @@ Module Survey
                     Dim name = controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
                     If name IsNot Nothing Then
                         name.Text = casFile
-                        controls.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                        controls.OfType(Of Button).First(Function(b) b.Text = If(casFile Is Nothing, "Cancel", "Open")).PerformClick()
                     Else
                         messages += 1
                         controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()

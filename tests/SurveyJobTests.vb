@@ -21,6 +21,15 @@ Public Class SurveyJobTests
         Assert.EndsWith("im1.png", form.Text)
         Assert.Equal(White, Survey.PixelAt(form, 100, 30, 90.5, 25.5).ToArgb())
         Assert.Equal(Black, Survey.PixelAt(form, 100, 30, 110.5, 25.5).ToArgb())
+        ' After a cancelled open, the survey stays open and zoom redraws over a magenta overpaint.
+        Dim cancel = Survey.Answer(Nothing)
+        form.OpenCSV.PerformClick()
+        cancel()
+        Using g = Graphics.FromImage(form.P2.Image)
+            g.Clear(Color.Magenta)
+        End Using
+        form.Button5.PerformClick()
+        Assert.Equal(White, Survey.PixelAt(form, 100, 30, 90.5, 25.5).ToArgb())
         form.Button3.PerformClick()
 
         Survey.Open(Survey.Make(1, {}, "Ratio,40"), form)
@@ -30,13 +39,15 @@ Public Class SurveyJobTests
     End Sub
 
     <Fact>
-    Sub OpenWithoutItsCsvShowsTheMessageAndSavesNothing()
-        Dim folder = Survey.Make(1, Nothing)
-        Dim form As New CASPER.交互识别()
-        form.Show()
+    Sub OpenWithoutItsCsvShowsTheMessageHidesThePanelAndSavesNothing()
+        Dim folder = Survey.Make(3, Nothing)
+        Dim form = Survey.Open(Survey.Make(2, {}))
         Dim done = Survey.Answer(Path.Combine(folder, "survey.cas"))
         form.OpenCSV.PerformClick()
         Assert.Equal(1, done())
+        ' The survey before it is no longer open: its panel is hidden, and X no longer loads an image.
+        Assert.False(form.Panel1.Visible)
+        Survey.Press(form, Keys.X)
         form.Button6.PerformClick()
         Survey.Confirm(AddressOf form.Close)
         Assert.False(File.Exists(Path.Combine(folder, "survey.csv")))
