@@ -33,7 +33,7 @@ Public Class 交互识别
     Dim Bw As Integer
     Dim Bh As Integer
 
-    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenCSV.Click
+    Private Sub OpenCSV_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenCSV.Click
         ' Holds off Draw while the combo boxes are refilled, since setting their text fires
         ' handlers that would draw before the bitmap and arrays are ready.
         initing = True
@@ -284,7 +284,7 @@ Public Class 交互识别
     ''' Draws every transect in red on a copy of the current image and writes Transects.png into the
     ''' survey folder, replacing any earlier one.
     ''' </summary>
-    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles B剖面线.Click
+    Private Sub B剖面线_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles B剖面线.Click
         Dim TCX As New Bitmap(读写图像.YBitmap)
         Dim Tpen As New Pen(Color.Red)
         Tpen.Width = 1
@@ -313,7 +313,7 @@ Public Class 交互识别
         Draw()
     End Sub
 
-    Private Sub Button10_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         ratio = ratio - 1
         If ratio <= 1 Then
             ratio = 1
@@ -425,7 +425,7 @@ Public Class 交互识别
         Button31.Focus()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoRec.Click
+    Private Sub AutoRec_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoRec.Click
         ' Autopoint(p) is 1 only for transects with no position in any image, so a transect with
         ' even one mark is left untouched.
         Dim Autopoint(psum) As Integer
@@ -791,7 +791,7 @@ Public Class 交互识别
         P2.Refresh()
     End Sub
 
-    Private Sub Button6_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         If Pathname <> "" Then
             SaveCSV()
         End If
@@ -925,7 +925,7 @@ Public Class 交互识别
     ''' the mean. Example: 10, 12 and 14 give a mean of 12 and a deviation of 1.63, so the limit is
     ''' 4.9. The values stay in Positions but are saved as empty cells.
     ''' </summary>
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim p, f As Integer
         For p = 1 To psum
             Dim j As Integer
@@ -969,7 +969,7 @@ Public Class 交互识别
     ''' <summary>
     ''' Closing writes the positions back when a survey is open.
     ''' </summary>
-    Private Sub 交互识别_你的窗体_FormClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.FormClosed
+    Private Sub 交互识别_FormClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.FormClosed
         If Pathname <> "" Then
             SaveCSV()
             MsgBox("File has been saved. For any problems about CASPRS please contact to contact@mail.example.")
