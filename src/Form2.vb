@@ -27,7 +27,6 @@ Public Class 交互识别
     Dim x As Integer
     Dim y As Integer
     Dim dist As Single
-    Dim Excel_on As Integer
     Dim BBitmap As Bitmap
     Dim G As Graphics
     Dim Bw As Integer
@@ -103,7 +102,6 @@ Public Class 交互识别
                 End Using
 
                 'Read Position & imagenames
-                Dim f As Integer
                 ' The companion csv must hold a header row, then fsum rows of number, image name
                 ' and one cell per transect. An empty cell means no position. A short row throws
                 ' and lands in the Catch below.
@@ -329,7 +327,6 @@ Public Class 交互识别
     Private Sub SaveCSV()
         Try
             Dim strNewData As String
-            Dim A As Integer
             Dim sw As New StreamWriter(dataname, False, System.Text.Encoding.GetEncoding("gb2312"))
             Dim p, f As Integer
             strNewData = "Image no,Image name"
@@ -479,13 +476,11 @@ Public Class 交互识别
     ''' (a hue rise). Transect endpoints must lie inside the image.
     ''' </summary>
     Public Sub Findbestpoint(ByVal Apno As Integer, ByRef maxgrad As Single, ByRef curpos As Integer)
-        Dim a(9000) As Single
         Dim avals(9000) As Single
         Dim valsr(9000) As Single
         Dim valsg(9000) As Single
         Dim valsb(9000) As Single
         Dim hues(9000) As Single
-        Dim np(9000) As Single
         Dim rr(9000) As Single
         Dim rg(9000) As Single
         Dim rb(9000) As Single
@@ -566,7 +561,6 @@ Public Class 交互识别
             ' The offset-2 channel goes in as hsv's R. Only the hue is kept; S and D are
             ' overwritten and unused.
             Call hsv(valsg(w0), valsr(w0), valsb(w0), hues(w0), S, D)
-            np(w0) = (valsb(w0) - valsg(w0)) / (valsg(w0) + valsb(w0) + 0.01)
         Next
         curpos = 1
         maxa = avals(1)
@@ -700,8 +694,7 @@ Public Class 交互识别
             Exit Sub
         End If
         G.Clear(Color.White)
-        Dim Rw, Rh, Rx, Ry As Integer
-        Dim dist As Single
+        Dim Rx, Ry As Integer
         Rx = Bw / ratio / 2
         Ry = Bh / ratio / 2
         G.DrawImage(读写图像.YBitmap, New Rectangle(0, 0, Rx * ratio * 2, Ry * ratio * 2), New Rectangle(Cx - Rx, Cy - Ry, Rx * 2, Ry * 2), GraphicsUnit.Pixel)
@@ -719,7 +712,7 @@ Public Class 交互识别
 
         Rx = Bw / ratio / 2
         Ry = Bh / ratio / 2
-        Dim p, f As Integer
+        Dim p As Integer
         For p = 1 To psum
             ' Marks on the current transect are red and larger, others blue. Stored positions are
             ' divided by resolution to get pixels along the line.
@@ -798,11 +791,7 @@ Public Class 交互识别
     End Sub
 
     Private Sub Out_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Out.Click
-        Dim i, p, f As Integer
-        Dim Wla As Single
-        Dim rv, gv, bv As Single
-        Dim rr, gg, bb As Single
-        Dim ll, ww, w1, w2, w3, w4, w5, w6, w7 As Single
+        Dim p, f As Integer
         Dim rvals(9000), gvals(9000), bvals(9000) As Single
         Dim strdataline As String
         Dim strdatalinec As String
@@ -812,10 +801,7 @@ Public Class 交互识别
         Dim rx1, rx2, rx3 As Single
         Dim gx1, gx2, gx3 As Single
         Dim bx1, bx2, bx3 As Single
-        Dim curpos As Single
         Dim curRv, curRr, curGv, curGr, curBv, curBr As Single
-        Dim X0 As Integer
-        Dim Y0 As Integer
         ' The output is written beside the survey file, as in "survey.casdata.csv".
         Dim sw As New StreamWriter(CSVfilename & "data.csv", False, System.Text.Encoding.GetEncoding("gb2312"))
         strdataline = "Filename" & "," & "Transect" & ","
@@ -928,7 +914,6 @@ Public Class 交互识别
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim p, f As Integer
         For p = 1 To psum
-            Dim j As Integer
             Dim fsum1 As Integer
             Dim total As Single
             Dim mean As Single
