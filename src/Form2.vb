@@ -481,9 +481,7 @@ Public Class 交互识别
         Dim valsg(9000) As Single
         Dim valsb(9000) As Single
         Dim hues(9000) As Single
-        Dim rr(9000) As Single
-        Dim rg(9000) As Single
-        Dim rb(9000) As Single
+        Dim grads(9000) As Single
         Dim maxa As Single
         Dim w0 As Integer
         Dim w1 As Integer
@@ -494,12 +492,12 @@ Public Class 交互识别
         Dim Dsum As Single
         Dim Ssum As Single
         Dim Si, Di As Integer
-        Dim S, D As Single
+        Dim S, V As Single
 
         Dim g00, g01, g10, g11 As Single
         Dim r00, r01, r10, r11 As Single
         Dim b00, b01, b10, b11 As Single
-        Dim w11, w21, w12, w22 As Single
+        Dim r0, g0, b0, r1, g1, b1 As Single
 
         ' Transect length in position units, so each sample index w0 is one position unit along
         ' the line, the same unit stored in Positions. Example: a 200-pixel transect at resolution
@@ -520,47 +518,45 @@ Public Class 交互识别
             ' Pixels are 3 bytes each and rows are stride bytes apart. The four reads take the
             ' pixel and its right, lower and lower-right neighbours, so every sample must lie at
             ' least one pixel inside the right and bottom edges.
-            g00 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 2)
-            r00 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 1)
+            r00 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 2)
+            g00 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 1)
             b00 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 0)
 
             x = Int(tmpx) + 1
             y = Int(tmpy)
-            g01 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 2)
-            r01 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 1)
+            r01 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 2)
+            g01 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 1)
             b01 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 0)
 
             x = Int(tmpx)
             y = Int(tmpy) + 1
-            g10 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 2)
-            r10 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 1)
+            r10 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 2)
+            g10 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 1)
             b10 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 0)
 
             x = Int(tmpx) + 1
             y = Int(tmpy) + 1
-            g11 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 2)
-            r11 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 1)
+            r11 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 2)
+            g11 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 1)
             b11 = 读写图像.bmpdata(y * 读写图像.stride + x * 3 + 0)
 
-            ' Bilinear blend per channel. w11, w21 and w12 are the top row and w22, rg and rb the
-            ' bottom row for byte offsets 2, 1 and 0. Each pair is then blended by the vertical
-            ' fraction.
+            ' Bilinear blend per channel: r0, g0 and b0 blend the top row and r1, g1 and b1 the
+            ' bottom row. Each pair is then blended by the vertical fraction.
             x = Int(tmpx)
             y = Int(tmpy)
-            w11 = g00 + (g01 - g00) * (tmpx - x)
-            w21 = r00 + (r01 - r00) * (tmpx - x)
-            w12 = b00 + (b01 - b00) * (tmpx - x)
-            w22 = g10 + (g11 - g10) * (tmpx - x)
-            rg(w0) = r10 + (r11 - r10) * (tmpx - x)
-            rb(w0) = b10 + (b11 - b10) * (tmpx - x)
-            valsg(w0) = w11 + (w22 - w11) * (tmpy - y)
-            valsr(w0) = w21 + (rg(w0) - w21) * (tmpy - y)
-            valsb(w0) = w12 + (rb(w0) - w12) * (tmpy - y)
+            r0 = r00 + (r01 - r00) * (tmpx - x)
+            g0 = g00 + (g01 - g00) * (tmpx - x)
+            b0 = b00 + (b01 - b00) * (tmpx - x)
+            r1 = r10 + (r11 - r10) * (tmpx - x)
+            g1 = g10 + (g11 - g10) * (tmpx - x)
+            b1 = b10 + (b11 - b10) * (tmpx - x)
+            valsr(w0) = r0 + (r1 - r0) * (tmpy - y)
+            valsg(w0) = g0 + (g1 - g0) * (tmpy - y)
+            valsb(w0) = b0 + (b1 - b0) * (tmpy - y)
 
-            avals(w0) = (valsg(w0) + valsr(w0) + valsb(w0)) / 3
-            ' The offset-2 channel goes in as hsv's R. Only the hue is kept; S and D are
-            ' overwritten and unused.
-            Call hsv(valsg(w0), valsr(w0), valsb(w0), hues(w0), S, D)
+            avals(w0) = (valsr(w0) + valsg(w0) + valsb(w0)) / 3
+            ' Only the hue is kept; S and V are overwritten and unused.
+            Call hsv(valsr(w0), valsg(w0), valsb(w0), hues(w0), S, V)
         Next
         curpos = 1
         maxa = avals(1)
@@ -594,7 +590,7 @@ Public Class 交互识别
         Loop
         dwlpos = curpos
 
-        ' rr(w0) is the mean hue of up to five samples after w0 minus the mean of up to five
+        ' grads(w0) is the mean hue of up to five samples after w0 minus the mean of up to five
         ' before. Only hues strictly between 5 and 180 on the 0..255 scale count, and -100 marks a
         ' side with no such hue. Entries outside minpos+5..maxpos-5 stay 0.
         For w0 = minpos + 5 To maxpos - 5
@@ -615,27 +611,27 @@ Public Class 交互识别
             If Si > 0 And Di > 0 Then
                 Ssum = Ssum / Si
                 Dsum = Dsum / Di
-                rr(w0) = Dsum - Ssum
+                grads(w0) = Dsum - Ssum
             Else
-                rr(w0) = -100
+                grads(w0) = -100
             End If
         Next w0
 
         curpos = dwlpos
         Dim curmax As Integer
         curmax = curpos
-        ' maxgrad is the largest rr from dwlpos up to maxpos-1. wlpos is the first position from
-        ' dwlpos where rr reaches half of it, or curmax if none does earlier.
-        maxgrad = rr(curpos)
+        ' maxgrad is the largest of grads from dwlpos up to maxpos-1. wlpos is the first position
+        ' from dwlpos where grads reaches half of it, or curmax if none does earlier.
+        maxgrad = grads(curpos)
         Do While curpos < maxpos
-            If maxgrad < rr(curpos) Then
-                maxgrad = rr(curpos)
+            If maxgrad < grads(curpos) Then
+                maxgrad = grads(curpos)
                 curmax = curpos
             End If
             curpos = curpos + 1
         Loop
         curpos = dwlpos
-        Do While (curpos < curmax And rr(curpos) < maxgrad / 2)
+        Do While (curpos < curmax And grads(curpos) < maxgrad / 2)
             curpos = curpos + 1
         Loop
         ' Results come back through the wlpos and dwlpos fields; curpos ends equal to wlpos.
