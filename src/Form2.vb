@@ -147,7 +147,7 @@ Public Class 交互识别
                 Bw = P2.Width
                 Bh = P2.Height
                 BBitmap = New Bitmap(Bw, Bh)
-                P2.Image = CType(BBitmap, Image)
+                P2.Image = BBitmap
                 G = Graphics.FromImage(BBitmap)
                 G.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
                 Chazhi.Items.Clear()
